@@ -1,0 +1,50 @@
+Imports System.IO
+
+Public Class LayImgViewerFrm
+
+    Private PicList As String()
+    ''' <summary>
+    ''' Starts at -1 so the first ShowNextImg shows index 0.
+    ''' </summary>
+    Private CurrentImgIndex As Integer = -1
+    Private Sub CancelBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelBtn.Click
+
+    End Sub
+
+    Private Sub LayImgViewerFrm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    End Sub
+    ''' <summary>
+    ''' Shows a new dialog over top-level files named prefix*.bmp. When none match it returns
+    ''' without showing anything; read errors go to MyErrorMsgBox.
+    ''' </summary>
+    Public Sub CustomShow(ByVal Path As String, ByVal FileInitial As String)
+        Try
+            Dim StrArray As String()
+            StrArray = IO.Directory.GetFiles(Path, FileInitial & "*" & ".bmp", SearchOption.TopDirectoryOnly)
+            If StrArray.Length = 0 Then Exit Sub
+            Dim frm As New LayImgViewerFrm
+            frm.PicList = StrArray
+            frm.ShowNextImg()
+            frm.PrevBtn.Enabled = False
+            frm.ShowDialog()
+        Catch ex As Exception
+            MyErrorMsgBox(ex, "", False)
+        End Try
+    End Sub
+
+    Private Sub ShowNextImg()
+        CurrentImgIndex += 1
+        ' Keeps the index on the last file when stepping past the end.
+        If CurrentImgIndex >= PicList.Length Then
+            CurrentImgIndex = PicList.Length - 1
+        End If
+        IMG.Image = Image.FromFile(PicList(CurrentImgIndex))
+        NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
+    End Sub
+    Private Sub ShowPrevImg()
+        CurrentImgIndex -= 1
+        If CurrentImgIndex < 0 Then CurrentImgIndex = 0
+        IMG.Image = Image.FromFile(PicList(CurrentImgIndex))
+        PrevBtn.Enabled = CurrentImgIndex < 0
+    End Sub
+End Class
