@@ -1,4 +1,5 @@
 Imports PelvaVel.MySqlServer
+Imports PelvaVel.SqlEnginesInfo
 Friend Class AttachDetachFrm
     Private Shared AppCurrentDir As String = myTools.IOTools.AppCurrentDir()
     ''' <summary>

@@ -44,9 +44,9 @@ Friend Class MainForm
     End Sub
 
     Private Sub CheckEnviorment()
-        ' Any slash anywhere in the command line switches to unattended mode. After processing,
+        ' Any slash after the program's own path switches to unattended mode. After processing,
         ' End stops the process, so the form is never shown.
-        Dim S As String = System.Environment.CommandLine
+        Dim S As String = Mid(System.Environment.CommandLine, Len(System.Environment.GetCommandLineArgs()(0)) + 1)
         If S.Contains("/") = False Then Return
         Call InitializeProgram(S)
         End
