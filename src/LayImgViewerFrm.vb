@@ -32,7 +32,7 @@ Public Class LayImgViewerFrm
         End Try
     End Sub
 
-    Private Sub ShowNextImg()
+    Private Sub ShowNextImg() Handles NextBtn.Click
         CurrentImgIndex += 1
         ' Keeps the index on the last file when stepping past the end.
         If CurrentImgIndex >= PicList.Length Then
@@ -40,11 +40,13 @@ Public Class LayImgViewerFrm
         End If
         IMG.Image = Image.FromFile(PicList(CurrentImgIndex))
         NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
+        PrevBtn.Enabled = CurrentImgIndex > 0
     End Sub
-    Private Sub ShowPrevImg()
+    Private Sub ShowPrevImg() Handles PrevBtn.Click
         CurrentImgIndex -= 1
         If CurrentImgIndex < 0 Then CurrentImgIndex = 0
         IMG.Image = Image.FromFile(PicList(CurrentImgIndex))
-        PrevBtn.Enabled = CurrentImgIndex < 0
+        PrevBtn.Enabled = CurrentImgIndex > 0
+        NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
     End Sub
 End Class

@@ -20,7 +20,7 @@ Friend Class MainForm
     End Property
 
     Private Sub InitializeDllVariables()
-        ' This runs from Load, so it only happens in interactive mode. In unattended mode the
+        ' This runs from Load, and from CheckEnviorment for unattended mode, where the
         ' constructor ends the process before Load fires.
         PelvaVel.MySqlServer.MyConnection.R_ConnectionUserPass = CStr(BelroroSqlSetting.mehruserpass())
         MyMsg.R_DefaultTitle = My.Resources.DefaultTitle
@@ -48,6 +48,7 @@ Friend Class MainForm
         ' End stops the process, so the form is never shown.
         Dim S As String = Mid(System.Environment.CommandLine, Len(System.Environment.GetCommandLineArgs()(0)) + 1)
         If S.Contains("/") = False Then Return
+        InitializeDllVariables()
         Call InitializeProgram(S)
         End
     End Sub
@@ -231,7 +232,6 @@ Friend Class MainForm
                 Try
                     If Not Param Is Nothing Then
                         Dim RU As New SQLDataBaseUpdate(CurrentCNN, Param)
-                        RU.Update()
                         If RU.Update() Then
                             PackageUpdatesform.GridLayout.UpdateGridLays(Param, CurrentCNN, False, True, False)
                             PackageUpdatesform.GridLayout.UpdatePrintLays(Param, CurrentCNN, False, True, False)

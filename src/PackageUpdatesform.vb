@@ -474,9 +474,9 @@ Public Class PackageUpdatesform
 
                 Dim Ext, F, CurrentFile As String
 
-                ' Windows matches file name patterns without regard to case, so "*.F*" also finds
-                ' ".f" files, and the extension is lowercased before ".f" is replaced.
-                For Each CurrentFile In IO.Directory.GetFiles(Path, "*.F*", SearchOption.TopDirectoryOnly)
+                ' The ".f" files that FilterQty counts; the extension is lowercased before ".f" is
+                ' replaced.
+                For Each CurrentFile In IO.Directory.GetFiles(Path, "*.f*", SearchOption.TopDirectoryOnly)
 
                     CurrentFile = CurrentFile.ToLower
 
@@ -561,7 +561,7 @@ Public Class PackageUpdatesform
                 If L = 0 AndAlso S.StartsWith("/*") AndAlso S.EndsWith("/*") Then
                     ' UpdateFilters passes True, so the title inside the file wins over the file
                     ' name.
-                    If OverwriteFilterTitle = True Or FilterName = "" Then FilterName = S.TrimStart("/*").TrimEnd("/*")
+                    If OverwriteFilterTitle = True Or FilterName = "" Then FilterName = S.TrimStart("/*".ToCharArray).TrimEnd("/*".ToCharArray)
                     ' Changing the loop variable here moves every later group by one line, because
                     ' the For keeps stepping by 3 from the new value.
                     L += 1
@@ -631,7 +631,7 @@ Public Class PackageUpdatesform
                 S = Str(L)
 
                 If L = 0 AndAlso S.StartsWith("/*") AndAlso S.EndsWith("/*") Then
-                    GetFilterFileTitle = S.TrimStart("/*").TrimEnd("/*")
+                    GetFilterFileTitle = S.TrimStart("/*".ToCharArray).TrimEnd("/*".ToCharArray)
                     L += 1
                     S = Str(L)
                 End If
