@@ -4,7 +4,9 @@ Namespace myTools
         ''' The program's folder, ending in a separator.
         ''' </summary>
         Public Shared Function AppCurrentDir() As String
-            Return AppDomain.CurrentDomain.BaseDirectory
+            Dim Dir As String = AppDomain.CurrentDomain.BaseDirectory
+            If Not Dir.EndsWith(IO.Path.DirectorySeparatorChar) Then Dir &= IO.Path.DirectorySeparatorChar
+            Return Dir
         End Function
 
         ''' <summary>
