@@ -6,6 +6,7 @@
 stubs=$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)
 source "$stubs/kerberos.sh"
 export MONO_IOMAP=all PATH="$stubs/sqlcmd/bin/Debug/net48:$PATH"
+chmod +x "$stubs/sqlcmd/bin/Debug/net48/sqlcmd.exe"
 if ! pgrep -f "mono .*SqlServer.exe" > /dev/null; then
   mono "$stubs/SqlServer/bin/Debug/net48/SqlServer.exe" > "${TMPDIR:-/tmp}/pelvavel-sqlserver.log" 2>&1 &
   for _ in $(seq 50); do mono "$stubs/sqlcmd/bin/Debug/net48/sqlcmd.exe" -L | grep -q '\\' && break; sleep 0.2; done

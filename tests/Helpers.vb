@@ -34,12 +34,27 @@ Public Class Dialogs
             Shown.Add(Text)
             ' Run from the message loop, not inside the tick, so a dialog the handler opens is
             ' answered in turn.
-            F.BeginInvoke(Sub() Handler(F, Text))
+            F.BeginInvoke(Sub() Handle(F, Text))
         Next
     End Sub
 
+    ''' <summary>
+    ''' A handler's failed assertion closes its dialog and fails the test at Dispose.
+    ''' </summary>
+    Private Sub Handle(ByVal F As Form, ByVal Text As String)
+        Try
+            Handler(F, Text)
+        Catch ex As Exception
+            If Failure Is Nothing Then Failure = ex
+            F.DialogResult = DialogResult.Cancel
+        End Try
+    End Sub
+
+    Private Failure As Exception
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Ticker.Dispose()
+        If Failure IsNot Nothing Then Throw New Exception("A dialog's handler failed", Failure)
     End Sub
 End Class
 

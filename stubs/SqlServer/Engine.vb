@@ -65,11 +65,10 @@ Module Engine
 
     Private Sub Restore(ByVal Name As String, ByVal BackupFile As String)
         Server.Database(Name)
+        If Not File.Exists(BackupFile) Then Throw New SqlError(3201, 16, "Cannot open backup device '" & BackupFile & "'. Operating system error 2(The system cannot find the file specified.)." & vbCrLf & "RESTORE DATABASE is terminating abnormally.")
         Dim Content As DataSet
         Try
             Content = Server.ReadDatabase(BackupFile)
-        Catch ex As FileNotFoundException
-            Throw New SqlError(3201, 16, "Cannot open backup device '" & BackupFile & "'. Operating system error 2(The system cannot find the file specified.)." & vbCrLf & "RESTORE DATABASE is terminating abnormally.")
         Catch ex As Exception
             Throw New SqlError(3241, 16, "The media family on device '" & BackupFile & "' is incorrectly formed. SQL Server cannot process this media family." & vbCrLf & "RESTORE DATABASE is terminating abnormally.")
         End Try
