@@ -9,7 +9,7 @@ Public Class Dialogs
     Implements IDisposable
     Public ReadOnly Shown As New List(Of String)
     Private ReadOnly Handler As Action(Of Form, String)
-    Private ReadOnly Handled As New HashSet(Of Form)
+    Private ReadOnly Handled As New List(Of Form)
     Private WithEvents Ticker As New Timer With {.Interval = 100}
 
     ''' <summary>
@@ -52,8 +52,15 @@ Public Class Dialogs
 
     Private Failure As Exception
 
+    ''' <summary>
+    ''' Disposes the dialogs it answered, last first, while their owners are alive: Mono's
+    ''' finalizer of a form whose owner is gone fails.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Ticker.Dispose()
+        For Each F As Form In Enumerable.Reverse(Handled)
+            F.Dispose()
+        Next
         If Failure IsNot Nothing Then Throw New Exception("A dialog's handler failed", Failure)
     End Sub
 End Class
