@@ -1,5 +1,5 @@
 ''' <summary>
-''' The attach / detach window (AttachDetachFrm) over BelroroSqlSetting.
+''' The attach / detach window (AttachDetachFrm) over BelroroSqlSetting, from its picture.
 ''' </summary>
 Public Class AttachDetachTests
     Private Shared Function DatabaseList() As String()
@@ -10,35 +10,34 @@ Public Class AttachDetachTests
 
     <Fact>
     Public Sub AttachShowsTheDatabaseAndDetachRemovesIt()
-        Dim Name As String = "t" & Guid.NewGuid.ToString("N").Substring(0, 10)
-        Dim FileName As String = NewFolder() & "hesab.mdf"
-        File.WriteAllText(FileName, "<NewDataSet />")
-        Dim Result As DialogResult
-        Using New Dialogs(Sub(F, Text)
-                              Dim A As AttachDetachFrm = CType(F, AttachDetachFrm)
-                              A.AttachServerNameBox.Text = Server
-                              A.DataPathTxt.Text = FileName
-                              A.AttachDatabaseTxt.Text = Name
-                              Raise(A.AttachBtn)
-                          End Sub)
-            Result = AttachDetachFrm.CustomShow(Nothing)
+        SaveDefault(NewDatabase())
+        Dim Name As String = Nothing
+        Dim FileName As String = NewDataFile(Name)
+        Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
+                                                         Dim A As AttachDetachFrm = CType(F, AttachDetachFrm)
+                                                         A.AttachServerNameBox.Text = Server
+                                                         A.DataPathTxt.Text = FileName
+                                                         A.AttachDatabaseTxt.Text = Name
+                                                         Raise(A.AttachBtn)
+                                                     End Sub)
+            Raise(Main.AttachDetachIMG)
         End Using
-        Assert.Equal(DialogResult.OK, Result)
         Assert.Contains(Name, DatabaseList)
 
+        SaveDefault(New MyConnection(".", Server, Name, 5, False, False, False, 30, 0))
         Dim PathShown As String = Nothing
-        Using D As New Dialogs(Sub(F, Text)
-                                   If TypeOf F Is AttachDetachFrm Then
-                                       Dim A As AttachDetachFrm = CType(F, AttachDetachFrm)
-                                       A.DetachPathTxt.PerformClick(A.DetachPathTxt.Properties.Buttons(0))
-                                       PathShown = A.DetachPathTxt.Text
-                                       Raise(A.DetachBtn)
-                                       A.DialogResult = DialogResult.Cancel
-                                   Else
-                                       Dialogs.Answer(F, DialogResult.OK)
-                                   End If
-                               End Sub)
-            AttachDetachFrm.CustomShow(New MyConnection(".", Server, Name, 5, False, False, False, 30, 0))
+        Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
+                                                         If TypeOf F Is AttachDetachFrm Then
+                                                             Dim A As AttachDetachFrm = CType(F, AttachDetachFrm)
+                                                             A.DetachPathTxt.PerformClick(A.DetachPathTxt.Properties.Buttons(0))
+                                                             PathShown = A.DetachPathTxt.Text
+                                                             Raise(A.DetachBtn)
+                                                             A.DialogResult = DialogResult.Cancel
+                                                         Else
+                                                             Dialogs.Answer(F, DialogResult.OK)
+                                                         End If
+                                                     End Sub)
+            Raise(Main.AttachDetachIMG)
             Assert.Equal(Texts.SuccecfulAction, D.Shown(1))
         End Using
         Assert.Equal(FileName, PathShown)

@@ -92,13 +92,21 @@ Public Module Fixture
     End Function
 
     ''' <summary>
+    ''' A new, empty data file and a lowercase database name for it.
+    ''' </summary>
+    Public Function NewDataFile(ByRef Name As String) As String
+        Name = "t" & Guid.NewGuid.ToString("N").Substring(0, 10)
+        NewDataFile = NewFolder() & "mehrdata_" & Name & ".mdf"
+        File.WriteAllText(NewDataFile, "<NewDataSet />")
+    End Function
+
+    ''' <summary>
     ''' Attaches a new, empty database with the program's user in it; returns its SQL-login
     ''' connection. FileName is set to its data file.
     ''' </summary>
     Public Function NewDatabase(Optional ByRef FileName As String = Nothing) As MyConnection
-        Dim Name As String = "t" & Guid.NewGuid.ToString("N").Substring(0, 10)
-        FileName = NewFolder() & "mehrdata_" & Name & ".mdf"
-        File.WriteAllText(FileName, "<NewDataSet />")
+        Dim Name As String = Nothing
+        FileName = NewDataFile(Name)
         BelroroSqlSetting.AttachDB(Server, Name, FileName)
         Using New Dialogs
             BelroroSqlSetting.MakeDatabaseUser(New MyConnection(".", Server, Name, 5, True, False, False, 30, 0))

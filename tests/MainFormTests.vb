@@ -46,9 +46,8 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub SqlServerSwitchesAttachTheDataFileAndSaveTheDefault()
-        Dim Name As String = "t" & Guid.NewGuid.ToString("N").Substring(0, 10)
-        Dim FileName As String = NewFolder() & "hesab.mdf"
-        File.WriteAllText(FileName, "<NewDataSet />")
+        Dim Name As String = Nothing
+        Dim FileName As String = NewDataFile(Name)
         Using F As New MainForm
             CallPrivate(F, "InitializeProgram", " /sqlserver=.\belroro /catalogname=" & Name & " /datapath=" & CommandPath(FileName))
             Assert.Equal(Name, F.CurrentCNN.DatabaseName)
@@ -73,9 +72,8 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub LoginSwitchMakesTheProgramsUserAndThePictureMakesItAgain()
-        Dim Name As String = "t" & Guid.NewGuid.ToString("N").Substring(0, 10)
-        Dim FileName As String = NewFolder() & "hesab.mdf"
-        File.WriteAllText(FileName, "<NewDataSet />")
+        Dim Name As String = Nothing
+        Dim FileName As String = NewDataFile(Name)
         BelroroSqlSetting.AttachDB(Server, Name, FileName)
         Dim Cnn As New MyConnection(".", Server, Name, 5, False, False, False, 30, 0)
         SaveDefault(Cnn)

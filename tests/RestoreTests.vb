@@ -12,7 +12,8 @@ Public Class RestoreTests
     ''' </summary>
     Private Shared Function RestoreThroughTheWindow(ByVal Current As MyConnection, ByVal Advanced As String) As List(Of String)
         Dim File As String = Backup()
-        Using D As New Dialogs(Sub(F, Text)
+        SaveDefault(Current)
+        Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
                                    If TypeOf F Is RestoreOptionFrm Then
                                        Dim O As RestoreOptionFrm = CType(F, RestoreOptionFrm)
                                        If Advanced IsNot Nothing Then
@@ -29,7 +30,7 @@ Public Class RestoreTests
                                        Dialogs.Answer(F, DialogResult.OK)
                                    End If
                                End Sub)
-            RestoreOptionFrm.Customshow(Current)
+            Raise(Main.RestoreIMG)
             Return D.Shown
         End Using
     End Function

@@ -9,7 +9,7 @@ Public Class ServerSelectTests
         SaveDefault(Old)
         Dim Lists As New List(Of Object)
         Dim Chosen As MyConnection
-        Using New Dialogs(Sub(F, Text)
+        Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
                               Dim S As ServerSelectForm = CType(F, ServerSelectForm)
                               Raise(S.CompuresBox, "OnDropDown")
                               Raise(S.ServersBox, "OnDropDown")
@@ -20,7 +20,9 @@ Public Class ServerSelectTests
                               S.DatabasesBox.Text = Cnn.DatabaseName
                               Raise(S.OKBTN)
                           End Sub)
-            Chosen = New ServerSelectForm().CustomShow(Old)
+            Raise(Main.ServerSelectIMG)
+            Chosen = Main.CurrentCNN
+            Assert.Same(Chosen, CustomCommand.R_DefaultConnection)
         End Using
         Assert.Contains(Server, Lists)
         Assert.Contains(Cnn.DatabaseName, Lists)
