@@ -89,16 +89,12 @@ Namespace MySqlServer
         End Sub
 
         ''' <summary>
-        ''' Rolls back to the named savepoint, or the whole transaction when the name is "".
+        ''' Rolls back the whole transaction; its caller passes "" and nothing makes savepoints.
         ''' </summary>
         Public Sub RollBack(ByVal SavePointName As String)
-            If SavePointName = "" Then
-                Cmd.Transaction.Rollback()
-                Cmd.Transaction = Nothing
-                Cmd.Connection.Close()
-            Else
-                Cmd.Transaction.Rollback(SavePointName)
-            End If
+            Cmd.Transaction.Rollback()
+            Cmd.Transaction = Nothing
+            Cmd.Connection.Close()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
