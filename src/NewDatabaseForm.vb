@@ -30,6 +30,8 @@ Public Class NewDatabaseForm
             MyErrorMsgBox(ex)
             NewDatabase.Close()
             Return False
+        Finally
+            NewDatabase.Dispose()
         End Try
 
     End Function

@@ -24,9 +24,11 @@ Public Class NewPeriodTests
         Dim Backup As String = Folder & "last.hbk.bak"
         WriteDatabaseFile(Backup, "print 'last period'")
         Dim Name As String = "p" & Guid.NewGuid.ToString("N").Substring(0, 10)
+        Dim Period As NewDatabaseForm = Nothing
         Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
                                                          If TypeOf F Is NewDatabaseForm Then
                                                              Dim N As NewDatabaseForm = CType(F, NewDatabaseForm)
+                                                             Period = N
                                                              N.DatabaseNameBox.Text = " " & Name & " "
                                                              N.BackupPath.Text = Backup
                                                              Raise(N.OkBtn)
@@ -35,6 +37,7 @@ Public Class NewPeriodTests
                                                          End If
                                                      End Sub)
             Raise(Main.PictureBox1)
+            Assert.True(Period.IsDisposed)
             Assert.Equal(Texts.SuccecfulAction, D.Shown.Last)
             Assert.Equal(Name, Main.CurrentCNN.DatabaseName)
         End Using
@@ -49,9 +52,11 @@ Public Class NewPeriodTests
         File.WriteAllText(Folder & "mehrdata_taken.mdf", "<NewDataSet />")
         Dim Focused As New List(Of String)
         Dim Result As Boolean
+        Dim Period As NewDatabaseForm = Nothing
         Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
                                                          If TypeOf F Is NewDatabaseForm Then
                                                              Dim N As NewDatabaseForm = CType(F, NewDatabaseForm)
+                                                             Period = N
                                                              N.DatabaseNameBox.Text = "taken"
                                                              N.BackupPath.Text = Folder & "missing.hbk.bak"
                                                              Raise(N.OkBtn)
@@ -65,6 +70,7 @@ Public Class NewPeriodTests
                                                          End If
                                                      End Sub)
             Result = New NewDatabaseForm().CustomShow(Main.CurrentCNN, Main)
+            Assert.True(Period.IsDisposed)
             Assert.Equal(Texts.EXCFileWithThisDatabaseNameExist, D.Shown.Last)
         End Using
         Assert.False(Result)
