@@ -38,14 +38,14 @@ Public Class LayImgViewerFrm
         If CurrentImgIndex >= PicList.Length Then
             CurrentImgIndex = PicList.Length - 1
         End If
-        IMG.Image = Image.FromFile(PicList(CurrentImgIndex))
+        IMG.Image = Image.FromFile(IO.Path.GetFullPath(PicList(CurrentImgIndex)))
         NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
         PrevBtn.Enabled = CurrentImgIndex > 0
     End Sub
     Private Sub ShowPrevImg() Handles PrevBtn.Click
         CurrentImgIndex -= 1
         If CurrentImgIndex < 0 Then CurrentImgIndex = 0
-        IMG.Image = Image.FromFile(PicList(CurrentImgIndex))
+        IMG.Image = Image.FromFile(IO.Path.GetFullPath(PicList(CurrentImgIndex)))
         PrevBtn.Enabled = CurrentImgIndex > 0
         NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
     End Sub

@@ -95,12 +95,12 @@ Public Class PackageUpdatesform
         If IO.File.Exists(Path & "print.txt") Then PrintCommentBox.Text = IO.File.ReadAllText(Path & "print.txt")
         If IO.File.Exists(Path & "filter.txt") Then FilterCommentBox.Text = IO.File.ReadAllText(Path & "filter.txt")
 
-        If IO.File.Exists(Path & "lay.bmp") Then GridLayImg.Image = Image.FromFile(Path & "lay.bmp")
+        If IO.File.Exists(Path & "lay.bmp") Then GridLayImg.Image = Image.FromFile(IO.Path.GetFullPath(Path & "lay.bmp"))
         ' The Tag holds the folder when any lay*.bmp exists, even without lay.bmp. A click then
         ' opens the viewer on the folder, while the box may still show the default image.
         If IO.Directory.GetFiles(Path, "lay*.bmp").Length > 0 Then GridLayImg.Tag = Path
         If IO.Directory.GetFiles(Path, "print*.bmp").Length > 0 Then PrintLayImg.Tag = Path
-        If IO.File.Exists(Path & "print.bmp") Then PrintLayImg.Image = Image.FromFile(Path & "print.bmp")
+        If IO.File.Exists(Path & "print.bmp") Then PrintLayImg.Image = Image.FromFile(IO.Path.GetFullPath(Path & "print.bmp"))
 
     End Sub
 
