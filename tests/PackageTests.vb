@@ -37,6 +37,18 @@ Public Class PackageTests
     End Sub
 
     <Fact>
+    Public Sub UpdateOnAMissingFolderShowsTheErrorAndTheNextSwitchRuns()
+        Dim FileName As String = Nothing
+        SaveDefault(NewDatabase(FileName))
+        Dim Folder As String = Files("a.sql", "print 'next'")
+        Using F As New MainForm, D As New Dialogs
+            CallPrivate(F, "InitializeProgram", " /update=" & CommandPath(Folder & "missing") & " /uploadfiles=" & CommandPath(Folder))
+            Assert.Contains("missing", D.Shown.Single)
+        End Using
+        Assert.Equal({"print 'next'"}, Batches(FileName))
+    End Sub
+
+    <Fact>
     Public Sub AFailingScriptShowsItsErrorAndStopsTheRestOfThePackage()
         Dim FileName As String = Nothing
         SaveDefault(NewDatabase(FileName))
@@ -138,26 +150,38 @@ Public Class PackageTests
     End Sub
 
     <Fact>
-    Public Sub PictureViewerStepsThroughTheLayoutPictures()
+    Public Sub PackageWindowShowsThePicturesAndTheViewerStepsThroughThem()
         Dim Folder As String = NewFolder()
-        For I As Integer = 1 To 3
-            Using B As New Bitmap(8, 8)
-                B.Save(Folder & "lay" & I & ".bmp", Imaging.ImageFormat.Bmp)
+        Dim Pictures() As String = {"lay", "lay1", "lay2", "print"}
+        For I As Integer = 0 To 3
+            Using B As New Bitmap(10 + I, 8)
+                B.Save(Folder & Pictures(I) & ".bmp", Imaging.ImageFormat.Bmp)
             End Using
         Next
+        Dim Widths As String = Nothing
         Dim Steps As New List(Of String)
-        Using New Dialogs(Sub(F, Text)
-                              Dim V As LayImgViewerFrm = CType(F, LayImgViewerFrm)
-                              Dim Look = Sub() Steps.Add(V.PrevBtn.Enabled & "," & V.NextBtn.Enabled)
-                              Look()
-                              For Each B As Button In {V.NextBtn, V.NextBtn, V.PrevBtn, V.PrevBtn}
-                                  B.PerformClick()
-                                  Look()
-                              Next
-                              V.DialogResult = DialogResult.Cancel
-                          End Sub)
-            Call New LayImgViewerFrm().CustomShow(Folder, "lay")
+        Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
+                                   If TypeOf F Is PackageUpdatesform Then
+                                       Dim P As PackageUpdatesform = CType(F, PackageUpdatesform)
+                                       P.PackagePath.Text = CommandPath(Folder)
+                                       Widths = P.GridLayImg.Image.Width & "," & P.PrintLayImg.Image.Width
+                                       Raise(P.GridLayImg)
+                                       P.DialogResult = DialogResult.Cancel
+                                   Else
+                                       Dim V As LayImgViewerFrm = CType(F, LayImgViewerFrm)
+                                       Dim Look = Sub() Steps.Add(V.PrevBtn.Enabled & "," & V.NextBtn.Enabled & "," & V.IMG.Image.Width)
+                                       Look()
+                                       For Each B As Button In {V.NextBtn, V.NextBtn, V.PrevBtn, V.PrevBtn}
+                                           B.PerformClick()
+                                           Look()
+                                       Next
+                                       V.DialogResult = DialogResult.Cancel
+                                   End If
+                               End Sub)
+            Raise(Main.PackageIMG)
         End Using
-        Assert.Equal({"False,True", "True,True", "True,False", "True,True", "False,True"}, Steps)
+        Assert.Equal("10,13", Widths)
+        Assert.Equal({"False,True", "True,True", "True,False", "True,True", "False,True"}, Steps.Select(Function(S) S.Substring(0, S.LastIndexOf(","))))
+        Assert.Equal(3, Steps.Select(Function(S) S.Substring(S.LastIndexOf(","))).Distinct.Count)
     End Sub
 End Class
