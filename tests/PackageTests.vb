@@ -160,6 +160,7 @@ Public Class PackageTests
         Next
         Dim Widths As String = Nothing
         Dim Steps As New List(Of String)
+        Dim Viewed As New List(Of Integer)
         Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
                                    If TypeOf F Is PackageUpdatesform Then
                                        Dim P As PackageUpdatesform = CType(F, PackageUpdatesform)
@@ -169,7 +170,10 @@ Public Class PackageTests
                                        P.DialogResult = DialogResult.Cancel
                                    Else
                                        Dim V As LayImgViewerFrm = CType(F, LayImgViewerFrm)
-                                       Dim Look = Sub() Steps.Add(V.PrevBtn.Enabled & "," & V.NextBtn.Enabled & "," & V.IMG.Image.Width)
+                                       Dim Look = Sub()
+                                                      Steps.Add(V.PrevBtn.Enabled & "," & V.NextBtn.Enabled)
+                                                      Viewed.Add(V.IMG.Image.Width)
+                                                  End Sub
                                        Look()
                                        For Each B As Button In {V.NextBtn, V.NextBtn, V.PrevBtn, V.PrevBtn}
                                            B.PerformClick()
@@ -181,7 +185,7 @@ Public Class PackageTests
             Raise(Main.PackageIMG)
         End Using
         Assert.Equal("10,13", Widths)
-        Assert.Equal({"False,True", "True,True", "True,False", "True,True", "False,True"}, Steps.Select(Function(S) S.Substring(0, S.LastIndexOf(","))))
-        Assert.Equal(3, Steps.Select(Function(S) S.Substring(S.LastIndexOf(","))).Distinct.Count)
+        Assert.Equal({"False,True", "True,True", "True,False", "True,True", "False,True"}, Steps)
+        Assert.Equal(3, Viewed.Distinct.Count)
     End Sub
 End Class
