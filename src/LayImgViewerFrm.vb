@@ -27,6 +27,8 @@ Public Class LayImgViewerFrm
             frm.ShowNextImg()
             frm.PrevBtn.Enabled = False
             frm.ShowDialog()
+            frm.IMG.Image.Dispose()
+            frm.Dispose()
         Catch ex As Exception
             MyErrorMsgBox(ex, "", False)
         End Try
@@ -38,14 +40,18 @@ Public Class LayImgViewerFrm
         If CurrentImgIndex >= PicList.Length Then
             CurrentImgIndex = PicList.Length - 1
         End If
+        Dim OldImage As Image = IMG.Image
         IMG.Image = Image.FromFile(IO.Path.GetFullPath(PicList(CurrentImgIndex)))
+        If OldImage IsNot Nothing Then OldImage.Dispose()
         NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
         PrevBtn.Enabled = CurrentImgIndex > 0
     End Sub
     Private Sub ShowPrevImg() Handles PrevBtn.Click
         CurrentImgIndex -= 1
         If CurrentImgIndex < 0 Then CurrentImgIndex = 0
+        Dim OldImage As Image = IMG.Image
         IMG.Image = Image.FromFile(IO.Path.GetFullPath(PicList(CurrentImgIndex)))
+        If OldImage IsNot Nothing Then OldImage.Dispose()
         PrevBtn.Enabled = CurrentImgIndex > 0
         NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
     End Sub

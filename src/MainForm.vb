@@ -235,7 +235,7 @@ Friend Class MainForm
                         If RU.Update() Then
                             PackageUpdatesform.GridLayout.UpdateGridLays(Param, CurrentCNN, False, True, False)
                             PackageUpdatesform.GridLayout.UpdatePrintLays(Param, CurrentCNN, False, True, False)
-                            PackageUpdatesform.GridLayout.UpdateFilters(Param, CurrentCNN, False, True, True)
+                            PackageUpdatesform.GridLayout.UpdateFilters(Param, CurrentCNN, False, True, False)
                         End If
                     End If
                 Catch ex As Exception

@@ -164,10 +164,9 @@ Public Class NewDatabaseForm
             Lines.Add(NewCnnStr)
             Dim LCnnStr As String
             For Each LCnnStr In AllLines
-                LCnnStr = LCnnStr.ToLower
-                If LCnnStr.StartsWith("0*/cnnstring") Then
+                If LCnnStr.ToLower.StartsWith("0*/cnnstring") Then
                     ' Strips the whole prefix, which is 16 characters and assumes a two-digit
-                    ' index. The rest is kept in lowercase because the line was lowered above.
+                    ' index. The rest is kept as it was written.
                     Lines.Add(LCnnStr.Remove(0, "0*/cnnstring00/*".Length))
                 End If
             Next
@@ -204,7 +203,7 @@ Public Class NewDatabaseForm
     Private Sub BackupPath_ButtonClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles BackupPath.ButtonClick
         Try
             If BackupPath.Text <> "" Then
-                OpenFileDialog1.InitialDirectory = BackupPath.Text
+                OpenFileDialog1.InitialDirectory = IO.Path.GetDirectoryName(BackupPath.Text)
             End If
 
             OpenFileDialog1.Filter = "Bakup file (*.hbk.bak)|*.hbk.bak"

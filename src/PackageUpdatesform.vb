@@ -90,17 +90,18 @@ Public Class PackageUpdatesform
     Private Sub FillTextAndImages(ByVal Path As String)
         ' Files are found by plain concatenation, so the folder needs a trailing backslash.
         If Not Path.EndsWith("\") Then Path = Path & "\"
-        If IO.File.Exists(Path & "sql.txt") Then SqlUpdateDesciptionTxt.Text = IO.File.ReadAllText(Path & "sql.txt")
-        If IO.File.Exists(Path & "lay.txt") Then LayCommentBox.Text = IO.File.ReadAllText(Path & "lay.txt")
-        If IO.File.Exists(Path & "print.txt") Then PrintCommentBox.Text = IO.File.ReadAllText(Path & "print.txt")
-        If IO.File.Exists(Path & "filter.txt") Then FilterCommentBox.Text = IO.File.ReadAllText(Path & "filter.txt")
+        ' Each text, image and Tag is set for every folder, so nothing of a folder shown before stays.
+        SqlUpdateDesciptionTxt.Text = If(IO.File.Exists(Path & "sql.txt"), IO.File.ReadAllText(Path & "sql.txt"), "")
+        LayCommentBox.Text = If(IO.File.Exists(Path & "lay.txt"), IO.File.ReadAllText(Path & "lay.txt"), "")
+        PrintCommentBox.Text = If(IO.File.Exists(Path & "print.txt"), IO.File.ReadAllText(Path & "print.txt"), "")
+        FilterCommentBox.Text = If(IO.File.Exists(Path & "filter.txt"), IO.File.ReadAllText(Path & "filter.txt"), "")
 
-        If IO.File.Exists(Path & "lay.bmp") Then GridLayImg.Image = Image.FromFile(IO.Path.GetFullPath(Path & "lay.bmp"))
+        GridLayImg.Image = If(IO.File.Exists(Path & "lay.bmp"), Image.FromFile(IO.Path.GetFullPath(Path & "lay.bmp")), DefaultIMG)
         ' The Tag holds the folder when any lay*.bmp exists, even without lay.bmp. A click then
         ' opens the viewer on the folder, while the box may still show the default image.
-        If IO.Directory.GetFiles(Path, "lay*.bmp").Length > 0 Then GridLayImg.Tag = Path
-        If IO.Directory.GetFiles(Path, "print*.bmp").Length > 0 Then PrintLayImg.Tag = Path
-        If IO.File.Exists(Path & "print.bmp") Then PrintLayImg.Image = Image.FromFile(IO.Path.GetFullPath(Path & "print.bmp"))
+        GridLayImg.Tag = If(IO.Directory.GetFiles(Path, "lay*.bmp").Length > 0, Path, Nothing)
+        PrintLayImg.Tag = If(IO.Directory.GetFiles(Path, "print*.bmp").Length > 0, Path, Nothing)
+        PrintLayImg.Image = If(IO.File.Exists(Path & "print.bmp"), Image.FromFile(IO.Path.GetFullPath(Path & "print.bmp")), DefaultIMG)
 
     End Sub
 
@@ -160,13 +161,14 @@ Public Class PackageUpdatesform
             Dim F As New PackageUpdatesform
 
             ' Set before ShowDialog because OkBtn_Click passes this connection to the update
-            ' calls. Any error while opening the dialog is ignored.
+            ' calls. An error while opening the dialog is shown.
             F.DefaultCnn = Cnn
 
             F.TopMost = True
             F.ShowDialog()
+            F.Dispose()
         Catch ex As Exception
-
+            MyMsg.MyErrorMsgBox(ex, "", False)
         End Try
     End Sub
     Public Shared Function UpdateSql(ByVal Path As String, ByVal CurrentCnn As MyConnection) As Boolean
@@ -225,8 +227,8 @@ Public Class PackageUpdatesform
 
                         ' With the replace option, each category is cleared only once, on its
                         ' first file; Cat records the cleared ones so later files in the same
-                        ' category are not deleted again. A failed delete is ignored and the
-                        ' import goes on.
+                        ' category are not deleted again. A failed delete stops the import, so
+                        ' no layout goes in beside the old ones.
                         If Rep AndAlso Not Cat.Contains(Ext) Then
                             Cat.Add(Ext)
 
@@ -239,7 +241,7 @@ Public Class PackageUpdatesform
                                 Cm.Execute(False)
 
                             Catch ex As Exception
-
+                                Throw
                             End Try
 
                         End If
@@ -374,7 +376,7 @@ Public Class PackageUpdatesform
                                 Cm.Execute(False)
 
                             Catch ex As Exception
-
+                                Throw
                             End Try
 
                         End If
@@ -499,7 +501,7 @@ Public Class PackageUpdatesform
                                 Cm.Execute(False)
 
                             Catch ex As Exception
-
+                                Throw
                             End Try
 
                         End If
@@ -604,15 +606,18 @@ Public Class PackageUpdatesform
                     Catch ex As Exception
                         Cm.RollBack("")
                         Throw ex
+                    Finally
+                        Cm.Dispose()
                     End Try
 
                 End With
 
 
             Catch ex As Exception
-                ' The error is shown here and not rethrown, so UpdateFilters still counts the file
-                ' as imported.
+                ' The error is shown here and rethrown, so UpdateFilters does not count the file
+                ' and offers to stop.
                 MyMsg.MyErrorMsgBox(ex, "", False)
+                Throw
             End Try
         End Sub
         Private Shared Function GetFilterFileTitle(ByVal FileName As String) As String

@@ -23,6 +23,7 @@ Friend Class RestoreOptionFrm
                 res = DialogResult.None
             Finally
                 .Close()
+                .Dispose()
             End Try
         End With
         Return res

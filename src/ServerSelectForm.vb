@@ -14,9 +14,8 @@ Friend Class ServerSelectForm
             Dim s() As String = MySetting.GetAllLocalSettingLines
 
             For Each line As String In s
-                line = line.ToLower
-                If line.StartsWith("0*/cnnstring") Then
-                    Dim n As New PelvaVel.MyObjects.ComboItem(line.Substring(3, "cnnstring00".Length), line.Remove(0, "0*/cnnstring00/*".Length))
+                If line.ToLower.StartsWith("0*/cnnstring") Then
+                    Dim n As New PelvaVel.MyObjects.ComboItem(line.ToLower.Substring(3, "cnnstring00".Length), line.Remove(0, "0*/cnnstring00/*".Length))
                     Me.RecentConfigBox.Items.Add(n)
                 End If
             Next
@@ -105,6 +104,7 @@ Friend Class ServerSelectForm
             Return Nothing
         Finally
             M.Release()
+            Form2.Dispose()
         End Try
     End Function
 
@@ -189,7 +189,7 @@ Friend Class ServerSelectForm
     End Sub
 
     Private Sub DatabasesBox_DropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DatabasesBox.DropDown
-        SqlEnginesInfo.FillDatabases("", Me.ServersBox.Text, DatabasesBox, False)
+        SqlEnginesInfo.FillDatabases(Me.CompuresBox.Text.Trim, Me.ServersBox.Text, DatabasesBox, False)
     End Sub
 
     Public Shared Function UserMakesNewConnection() As PelvaVel.MySqlServer.MyConnection

@@ -22,6 +22,7 @@ Public Class SqlEnginesInfo
                     canAdd = True
                 End If
             End While
+            srRun.Close()
 
         Catch
         Finally
@@ -59,9 +60,10 @@ Public Class SqlEnginesInfo
         End Try
     End Sub
     ''' <summary>
-    ''' Reads only the cached Servers, so the list stays empty until FillServers has run.
+    ''' Reads the Servers of the one scan, which the first of this or FillServers runs.
     ''' </summary>
     Friend Shared Sub FillComputers(ByVal CMB As ComboBox)
+        FillSqlServers()
         CMB.Items.Clear()
         Dim ms As New MouseCursor(Nothing, Nothing)
         Try

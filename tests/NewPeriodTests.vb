@@ -42,7 +42,7 @@ Public Class NewPeriodTests
             Assert.Equal(Name, Main.CurrentCNN.DatabaseName)
         End Using
         Assert.Equal({"print 'last period'", "print 'transfer'"}, Batches(Folder & "mehrdata_" & Name & ".mdf"))
-        Assert.Equal(Current.DatabaseName, New MyConnection(MySetting.GetAllLocalSettingLines()(1).Substring(16), False, False, False, 30, 0).DatabaseName, ignoreCase:=True)
+        Assert.Equal("0*/cnnstring01/*" & Current.CnnStringDisplay, MySetting.GetAllLocalSettingLines()(1))
     End Sub
 
     <Fact>

@@ -158,15 +158,20 @@ Public Class PackageTests
                 B.Save(Folder & Pictures(I) & ".bmp", Imaging.ImageFormat.Bmp)
             End Using
         Next
-        Dim Widths As String = Nothing
+        File.WriteAllText(Folder & "lay.txt", "Grid layouts")
+        Dim Shown As New List(Of String)
         Dim Steps As New List(Of String)
         Dim Viewed As New List(Of Integer)
         Using Main As New MainForm, D As New Dialogs(Sub(F, Text)
                                    If TypeOf F Is PackageUpdatesform Then
                                        Dim P As PackageUpdatesform = CType(F, PackageUpdatesform)
+                                       Dim Look = Sub() Shown.Add(P.GridLayImg.Image.Width & "," & P.PrintLayImg.Image.Width & "," & P.LayCommentBox.Text & "," & (P.GridLayImg.Tag Is Nothing))
+                                       Look()
                                        P.PackagePath.Text = CommandPath(Folder)
-                                       Widths = P.GridLayImg.Image.Width & "," & P.PrintLayImg.Image.Width
+                                       Look()
                                        Raise(P.GridLayImg)
+                                       P.PackagePath.Text = CommandPath(NewFolder())
+                                       Look()
                                        P.DialogResult = DialogResult.Cancel
                                    Else
                                        Dim V As LayImgViewerFrm = CType(F, LayImgViewerFrm)
@@ -184,7 +189,8 @@ Public Class PackageTests
                                End Sub)
             Raise(Main.PackageIMG)
         End Using
-        Assert.Equal("10,13", Widths)
+        Assert.Equal("10,13,Grid layouts,False", Shown(1))
+        Assert.Equal(Shown(0), Shown(2))
         Assert.Equal({"False,True", "True,True", "True,False", "True,True", "False,True"}, Steps)
         Assert.Equal(3, Viewed.Distinct.Count)
     End Sub

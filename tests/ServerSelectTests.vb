@@ -6,6 +6,7 @@ Public Class ServerSelectTests
     Public Sub OkWithAWorkingDatabaseMakesItCurrentAndFirstInTheRecentList()
         Dim Cnn As MyConnection = NewDatabase()
         Dim Old As New MyConnection(".", Server, "olddatabase", 15, False, False, False, 30, 0)
+        MySetting.SaveAllLocalSettingLines({})
         SaveDefault(Old)
         Dim Lists As New List(Of Object)
         Dim Chosen As MyConnection
@@ -14,7 +15,11 @@ Public Class ServerSelectTests
                               Raise(S.CompuresBox, "OnDropDown")
                               Raise(S.ServersBox, "OnDropDown")
                               Lists.AddRange(S.ServersBox.Items.Cast(Of Object))
+                              S.CompuresBox.Text = "nohost"
                               S.ServersBox.Text = Server
+                              Raise(S.DatabasesBox, "OnDropDown")
+                              Assert.Empty(S.DatabasesBox.Items)
+                              S.CompuresBox.Text = ""
                               Raise(S.DatabasesBox, "OnDropDown")
                               Lists.AddRange(S.DatabasesBox.Items.Cast(Of Object))
                               S.DatabasesBox.Text = Cnn.DatabaseName
@@ -27,7 +32,7 @@ Public Class ServerSelectTests
         Assert.Contains(Server, Lists)
         Assert.Contains(Cnn.DatabaseName, Lists)
         Assert.Equal(Cnn.DatabaseName, Chosen.DatabaseName)
-        Assert.Equal({"0*/cnnstring00/*" & Chosen.CnnStringDisplay, "0*/cnnstring01/*" & Old.CnnStringDisplay.ToLower}, MySetting.GetAllLocalSettingLines)
+        Assert.Equal({"0*/cnnstring00/*" & Chosen.CnnStringDisplay, "0*/cnnstring01/*" & Old.CnnStringDisplay}, MySetting.GetAllLocalSettingLines)
         Assert.Equal(Cnn.DatabaseName, BelroroSqlSetting.GetDefaultConnection(False).DatabaseName)
     End Sub
 
