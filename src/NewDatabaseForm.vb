@@ -151,7 +151,7 @@ Public Class NewDatabaseForm
                     DatabaseNameBox.EditValue, _
                     CurrentCnn.ConnectionTimeOut, False, False, False, 30, 0)
 
-            If Not NewCnn.TestConectivity = MyConnection.ConectionConectivityEnum.Conected Then
+            If Not NewCnn.TestConectivity = MyConnection.ConectionConectivityEnum.Valid Then
                 MyErrorMsgBox(My.Resources.EXCNewConnectionHasProblem)
                 Exit Sub
             End If

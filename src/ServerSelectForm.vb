@@ -46,7 +46,7 @@ Friend Class ServerSelectForm
             ' defaults to 15.
             Dim conn As New MySqlServer.MyConnection(Me.CompuresBox.Text, Me.ServersBox.Text, Me.DatabasesBox.Text, CType(Me.ConnectionTimeOutTxt.EditValue, Integer), False, False, False, 30, 0)
             Select Case conn.TestConectivity
-                Case MySqlServer.MyConnection.ConectionConectivityEnum.IsConective
+                Case MySqlServer.MyConnection.ConectionConectivityEnum.Valid
                     Me.DialogResult = Windows.Forms.DialogResult.OK
                     ' CustomShow reads Form2's controls after ShowDialog returns, so the form must
                     ' not be disposed here.

@@ -13,10 +13,7 @@ Namespace MySqlServer
 
         Public Enum ConectionConectivityEnum
             NotConected = 0
-            ' One success under the names its callers use.
             Valid = 1
-            IsConective = 1
-            Conected = 1
         End Enum
 
         Public ComputerName As String
