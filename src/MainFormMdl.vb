@@ -1,6 +1,3 @@
-Imports PelvaVel.CommonCode
-
-
 Module MainFormMdl
    ' Digs up the path information for this location.
    Function ImagePath() As String
