@@ -35,7 +35,7 @@ Partial Class MainForm
         Me.Label5 = New System.Windows.Forms.Label
         Me.PackageIMG = New System.Windows.Forms.PictureBox
         Me.Label6 = New System.Windows.Forms.Label
-        Me.PictureBox1 = New System.Windows.Forms.PictureBox
+        Me.NewPeriodIMG = New System.Windows.Forms.PictureBox
         Me.Label7 = New System.Windows.Forms.Label
         CType(Me.ServerSelectIMG, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.AttachDetachIMG, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -43,7 +43,7 @@ Partial Class MainForm
         CType(Me.BelroroUserLoginPic, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.TestPic, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.PackageIMG, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.NewPeriodIMG, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'OpenFileDialog1
@@ -174,16 +174,16 @@ Partial Class MainForm
         Me.Label6.Text = "بارگذاری"
         Me.Label6.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'PictureBox1
+        'NewPeriodIMG
         '
-        Me.PictureBox1.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.PictureBox1.Image = CType(resources.GetObject("PictureBox1.Image"), System.Drawing.Image)
-        Me.PictureBox1.Location = New System.Drawing.Point(247, 136)
-        Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.Size = New System.Drawing.Size(94, 96)
-        Me.PictureBox1.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
-        Me.PictureBox1.TabIndex = 3
-        Me.PictureBox1.TabStop = False
+        Me.NewPeriodIMG.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.NewPeriodIMG.Image = CType(resources.GetObject("NewPeriodIMG.Image"), System.Drawing.Image)
+        Me.NewPeriodIMG.Location = New System.Drawing.Point(247, 136)
+        Me.NewPeriodIMG.Name = "NewPeriodIMG"
+        Me.NewPeriodIMG.Size = New System.Drawing.Size(94, 96)
+        Me.NewPeriodIMG.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
+        Me.NewPeriodIMG.TabIndex = 3
+        Me.NewPeriodIMG.TabStop = False
         '
         'Label7
         '
@@ -204,7 +204,7 @@ Partial Class MainForm
         Me.Controls.Add(Me.Label6)
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.Label4)
-        Me.Controls.Add(Me.PictureBox1)
+        Me.Controls.Add(Me.NewPeriodIMG)
         Me.Controls.Add(Me.PackageIMG)
         Me.Controls.Add(Me.TestPic)
         Me.Controls.Add(Me.BelroroUserLoginPic)
@@ -230,7 +230,7 @@ Partial Class MainForm
         CType(Me.BelroroUserLoginPic, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.TestPic, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.PackageIMG, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.NewPeriodIMG, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub
@@ -249,6 +249,6 @@ Partial Class MainForm
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents PackageIMG As System.Windows.Forms.PictureBox
     Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents NewPeriodIMG As System.Windows.Forms.PictureBox
 
 End Class

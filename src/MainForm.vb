@@ -22,7 +22,7 @@ Friend Class MainForm
     Private Sub InitializeDllVariables()
         ' This runs from Load, and from CheckEnviorment for unattended mode, where the
         ' constructor ends the process before Load fires.
-        PelvaVel.MySqlServer.MyConnection.R_ConnectionUserPass = CStr(BelroroSqlSetting.mehruserpass())
+        PelvaVel.MySqlServer.MyConnection.R_ConnectionUserPass = BelroroSqlSetting.mehruserpass()
         MyMsg.R_DefaultTitle = My.Resources.DefaultTitle
         MySqlServer.CustomCommand.R_QueryTimeOut = 100
     End Sub
@@ -273,14 +273,14 @@ Friend Class MainForm
         ' The whole line is lowercased so keys match the Case labels. This also lowercases
         ' parameter values such as paths.
         Dim S As String = Strings.LCase(Command)
-        Dim SQl As String
+        Dim SqlServer As String
         ' Each switch becomes one segment, and the first segment is the executable path. For
         ' example, "app.exe /sqlserver=pc1\sql /login" splits into "app.exe ", "sqlserver=pc1\sql
         ' " and "login". Parameter values therefore cannot contain "/".
         Dim SV() As String = S.Split("/"c)
         Dim DataBase As String
         Dim DataPath As String
-        SQl = FindInArray(SV, "sqlserver=")
+        SqlServer = FindInArray(SV, "sqlserver=")
         DataBase = FindInArray(SV, "catalogname=")
         DataPath = FindInArray(SV, "datapath=")
 
@@ -288,16 +288,16 @@ Friend Class MainForm
 
             ' Attaching only happens when all three switches are present, and it runs before the
             ' connection string is saved.
-            If DataPath IsNot Nothing And DataBase IsNot Nothing And SQl IsNot Nothing Then
+            If DataPath IsNot Nothing And DataBase IsNot Nothing And SqlServer IsNot Nothing Then
                 ' The server value must contain a backslash. Part (1) is the instance and part (0)
                 ' the machine. Without a backslash, indexing throws, and the Catch below shows the
                 ' error and ends the process.
                 BelroroSqlSetting.AttachDataBastToBelroro _
-                (SQl.Split("\"c)(1), DataBase, DataPath)
+                (SqlServer.Split("\"c)(1), DataBase, DataPath)
             End If
 
-            If SQl IsNot Nothing And DataBase IsNot Nothing Then
-                Dim Cnn As New MyConnection(SQl.Split("\"c)(0), SQl.Split("\"c)(1), DataBase, 30, False, False, False, 30, 0)
+            If SqlServer IsNot Nothing And DataBase IsNot Nothing Then
+                Dim Cnn As New MyConnection(SqlServer.Split("\"c)(0), SqlServer.Split("\"c)(1), DataBase, 30, False, False, False, 30, 0)
                 ' Saving this makes the GetDefaultConnection call below pick up the server and
                 ' catalog given on the command line.
                 BelroroSqlSetting.SaveAsDefaultCnnString(Cnn.CnnStringDisplay())
@@ -366,18 +366,14 @@ Friend Class MainForm
         Me.CenterToScreen()
     End Sub
 
-    ''' <summary>
-    ''' Despite its name, this handles the login-user picture. PictureBox1 is handled by
-    ''' PictureBox1_Click_1.
-    ''' </summary>
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BelroroUserLoginPic.Click
+    Private Sub BelroroUserLoginPic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BelroroUserLoginPic.Click
         Dim Cnn As MyConnection = ValidConnection()
         If Cnn Is Nothing Then Exit Sub
         BelroroSqlSetting.MakeDatabaseUser(Cnn)
     End Sub
 
 
-    Private Sub Testpic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestPic.Click
+    Private Sub TestPic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestPic.Click
         Dim Cnn As MyConnection = ValidConnection()
         If Cnn Is Nothing Then Exit Sub
         MyMsgBox(My.Resources.CnnTestSuccess, MsgBoxStyle.OkOnly, "", Nothing)
@@ -404,7 +400,7 @@ Friend Class MainForm
         PackageUpdatesform.CustomShow(CurrentCNN)
     End Sub
   
-    Private Sub PictureBox1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
+    Private Sub NewPeriodIMG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewPeriodIMG.Click
         ' The default connection is reloaded only when the new-period form returns True. Otherwise
         ' CurrentCNN stays unchanged.
         If My.Forms.NewDatabaseForm.CustomShow(CurrentCNN, Me) Then

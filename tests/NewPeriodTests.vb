@@ -36,7 +36,7 @@ Public Class NewPeriodTests
                                                              Dialogs.Answer(F, DialogResult.OK)
                                                          End If
                                                      End Sub)
-            Raise(Main.PictureBox1)
+            Raise(Main.NewPeriodIMG)
             Assert.True(Period.IsDisposed)
             Assert.Equal(Texts.SuccecfulAction, D.Shown.Last)
             Assert.Equal(Name, Main.CurrentCNN.DatabaseName)
