@@ -48,8 +48,8 @@ Friend Class ServerSelectForm
             Select Case conn.TestConectivity
                 Case MySqlServer.MyConnection.ConectionConectivityEnum.Valid
                     Me.DialogResult = Windows.Forms.DialogResult.OK
-                    ' CustomShow reads Form2's controls after ShowDialog returns, so the form must
-                    ' not be disposed here.
+                    ' CustomShow reads SelectForm's controls after ShowDialog returns, so the form
+                    ' must not be disposed here.
                     Me.Hide()
                 Case Else
                     MyMsg.MyErrorMsgBox(My.Resources.Resources.ErrMSGNoAvailableConnection, Nothing)
@@ -65,37 +65,38 @@ Friend Class ServerSelectForm
         As PelvaVel.MySqlServer.MyConnection
 
         ' A fresh form is shown each time; Me serves only as the owner of the wait cursor.
-        Dim Form2 As New ServerSelectForm
+        Dim SelectForm As New ServerSelectForm
         Dim M As New MouseCursor(Me, Nothing)
         Try
-            Form2.FillRecentBox()
+            SelectForm.FillRecentBox()
             If CurrentConnection IsNot Nothing Then
-                Form2.OldServerNameBox.Text = CurrentConnection.ComputerName & "\" & CurrentConnection.ServerName
-                Form2.OldDatabaseNameBox.Text = CurrentConnection.DatabaseName
+                SelectForm.OldServerNameBox.Text = CurrentConnection.ComputerName & "\" & CurrentConnection.ServerName
+                SelectForm.OldDatabaseNameBox.Text = CurrentConnection.DatabaseName
             End If
 
-            Form2.ShowDialog()
-            If Form2.DialogResult <> DialogResult.OK Then Form2.Close() : Return CurrentConnection
+            SelectForm.ShowDialog()
+            If SelectForm.DialogResult <> DialogResult.OK Then SelectForm.Close() : Return CurrentConnection
 
             Dim NewConnection As New PelvaVel.MySqlServer.MyConnection( _
-            Form2.CompuresBox.Text, _
-            Form2.ServersBox.Text, _
-            Form2.DatabasesBox.Text, _
-            CType(Form2.ConnectionTimeOutTxt.EditValue, Integer), False, False, False, 30, 0)
+            SelectForm.CompuresBox.Text, _
+            SelectForm.ServersBox.Text, _
+            SelectForm.DatabasesBox.Text, _
+            CType(SelectForm.ConnectionTimeOutTxt.EditValue, Integer), False, False, False, 30, 0)
 
             ' Moves the chosen connection to the top of the list. The match ignores case, and only
             ' the first match is removed.
-            Dim sss0 As String = NewConnection.CnnStringDisplay.ToLower
-            For Each cbt As MyObjects.ComboItem In Form2.RecentConfigBox.Items
-                If cbt.DisplayText.ToLower = sss0 Then
-                    Form2.RecentConfigBox.Items.Remove(cbt)
+            Dim NewCnnString As String = NewConnection.CnnStringDisplay.ToLower
+            For Each Item As MyObjects.ComboItem In SelectForm.RecentConfigBox.Items
+                If Item.DisplayText.ToLower = NewCnnString Then
+                    SelectForm.RecentConfigBox.Items.Remove(Item)
                     Exit For
                 End If
             Next
             ' The new item has no key. SaveAllRecent numbers entries by position, so after a save
-            ' the top entry is stored as cnnstring00, which Button1_Click refuses to remove.
-            Form2.RecentConfigBox.Items.Insert(0, New PelvaVel.MyObjects.ComboItem(Nothing, NewConnection.CnnStringDisplay))
-            Form2.SaveAllRecent()
+            ' the top entry is stored as cnnstring00, which RemoveFromListBtn_Click refuses to
+            ' remove.
+            SelectForm.RecentConfigBox.Items.Insert(0, New PelvaVel.MyObjects.ComboItem(Nothing, NewConnection.CnnStringDisplay))
+            SelectForm.SaveAllRecent()
 
             Return NewConnection
         Catch ex As Exception
@@ -104,42 +105,42 @@ Friend Class ServerSelectForm
             Return Nothing
         Finally
             M.Release()
-            Form2.Dispose()
+            SelectForm.Dispose()
         End Try
     End Function
 
     Private Sub SaveAllRecent()
-        Dim s1() As String = MySetting.GetAllLocalSettingLines
-        Dim s2(s1.Length - 1) As String
+        Dim AllLines() As String = MySetting.GetAllLocalSettingLines
+        Dim NewLines(AllLines.Length - 1) As String
 
-        Dim nexta1 As Integer = 0
-        Dim temp_c As Integer
+        Dim NextLine As Integer = 0
+        Dim CnnLines As Integer
 
         ' Moves non-connection lines to the front. For example, with 5 lines of which 2 are
-        ' connections, 3 are kept and temp_c is 2.
-        For i As Integer = 0 To s1.Length - 1
-            If Not s1(i).ToLower.StartsWith("0*/cnnstring") Then
-                s2(i - temp_c) = s1(i)
+        ' connections, 3 are kept and CnnLines is 2.
+        For i As Integer = 0 To AllLines.Length - 1
+            If Not AllLines(i).ToLower.StartsWith("0*/cnnstring") Then
+                NewLines(i - CnnLines) = AllLines(i)
             Else
-                temp_c += 1
+                CnnLines += 1
             End If
         Next
 
-        ReDim Preserve s2(s2.Length - temp_c - 1)
-        nexta1 = s2.Length
+        ReDim Preserve NewLines(NewLines.Length - CnnLines - 1)
+        NextLine = NewLines.Length
 
-        ReDim Preserve s2(s2.Length + Me.RecentConfigBox.Items.Count - 1)
+        ReDim Preserve NewLines(NewLines.Length + Me.RecentConfigBox.Items.Count - 1)
 
         For i As Integer = 0 To Me.RecentConfigBox.Items.Count - 1
-            s2(nexta1) = "0*/cnnstring" + Format(i, "00") + "/*" & Me.RecentConfigBox.Items.Item(i).DisplayText
-            nexta1 += 1
+            NewLines(NextLine) = "0*/cnnstring" + Format(i, "00") + "/*" & Me.RecentConfigBox.Items.Item(i).DisplayText
+            NextLine += 1
         Next
 
-        MySetting.SaveAllLocalSettingLines(s2)
+        MySetting.SaveAllLocalSettingLines(NewLines)
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveFromListBtn.Click
+    Private Sub RemoveFromListBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveFromListBtn.Click
         Try
             If Me.RecentConfigBox.SelectedIndex >= 0 Then
                 Dim c As PelvaVel.MyObjects.ComboItem = CType(Me.RecentConfigBox.SelectedItem, PelvaVel.MyObjects.ComboItem)
@@ -167,10 +168,10 @@ Friend Class ServerSelectForm
         Try
             If Me.RecentConfigBox.SelectedIndex >= 0 Then
 
-                Dim cmbi As PelvaVel.MyObjects.ComboItem = CType(Me.RecentConfigBox.SelectedItem, PelvaVel.MyObjects.ComboItem)
+                Dim Item As PelvaVel.MyObjects.ComboItem = CType(Me.RecentConfigBox.SelectedItem, PelvaVel.MyObjects.ComboItem)
                 ' The stored display text is parsed back into a connection. A parse failure leaves
                 ' the fields only partly updated.
-                Dim C As New PelvaVel.MySqlServer.MyConnection(cmbi.DisplayText, False, False, False, 30, 0)
+                Dim C As New PelvaVel.MySqlServer.MyConnection(Item.DisplayText, False, False, False, 30, 0)
                 Me.ConnectionTimeOutTxt.EditValue = C.ConnectionTimeOut
 
                 Me.CompuresBox.Text = C.ComputerName
@@ -184,7 +185,7 @@ Friend Class ServerSelectForm
         End Try
     End Sub
 
-    Private Sub ServersBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ServersBox.TextChanged
+    Private Sub ServersBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ServersBox.TextChanged
         Me.DatabasesBox.Tag = Nothing
     End Sub
 
