@@ -98,8 +98,8 @@ Public Class SqlEnginesInfo
             ' 0x01 is the sa login SID, so this skips the system databases.
             cmm = New MySqlServer.CustomCommand("select name from sys.databases where owner_sid<>0x01", Conn, CommandType.Text, Nothing, True, True, 10)
             dat = cmm.Fill()
-            For Each roo As DataRow In dat.Rows
-                CMB.Items.Add(roo(0))
+            For Each Row As DataRow In dat.Rows
+                CMB.Items.Add(Row(0))
             Next
 
         Catch ex As Exception
