@@ -106,7 +106,7 @@ Public Class PackageUpdatesform
     End Sub
 
    
-    Private Sub PackageUpdateFrm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub PackageUpdatesform_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Saved before any package image replaces it, so the else branch of
         ' PackagePath_EditValueChanged can restore it.
         DefaultIMG = GridLayImg.Image
@@ -210,8 +210,6 @@ Public Class PackageUpdatesform
 
                 If Not Path.EndsWith("\") Then Path = Path & "\"
 
-                Dim Files As New ArrayList
-
                 Dim Ext, F, CurrentFile As String
 
                 For Each CurrentFile In IO.Directory.GetFiles(Path, "*.*", SearchOption.TopDirectoryOnly)
@@ -301,9 +299,7 @@ Public Class PackageUpdatesform
 
         Shared Function AddLayoutFileToDataBase(ByVal FilePath As String, ByVal RefID As Integer, ByVal LayoutName As String, Optional ByVal DefaultLayout As Boolean = False, Optional ByVal PreLayout As Boolean = False, Optional ByVal ErrorOnDoublicateName As Boolean = True, Optional ByVal OldID As Integer = 0) As Integer
 
-            Dim Str As Stream = Nothing
-
-            Str = New MemoryStream(File.ReadAllBytes(FilePath))
+            Dim Str As New MemoryStream(File.ReadAllBytes(FilePath))
 
             AddLayoutFileToDataBase = AddGridLayoutToDataBase(Str, RefID, LayoutName, DefaultLayout, PreLayout, OldID)
 
@@ -346,8 +342,6 @@ Public Class PackageUpdatesform
             Dim Cat As New ArrayList
             Try
                 If Not Path.EndsWith("\") Then Path = Path & "\"
-
-                Dim Files As New ArrayList
 
                 Dim Ext, F, CurrentFile As String
 
@@ -420,9 +414,7 @@ Public Class PackageUpdatesform
 
         Public Shared Function AddPrintLayoutFileToDataBase(ByVal FilePath As String, ByVal RefID As Integer, ByVal LayoutName As String, Optional ByVal DefaultLayout As Boolean = False, Optional ByVal PreLayout As Boolean = False, Optional ByVal ErrorOnDoublicateName As Boolean = True, Optional ByVal OldID As Integer = 0) As Integer
 
-            Dim Str As Stream = Nothing
-
-            Str = New MemoryStream(File.ReadAllBytes(FilePath))
+            Dim Str As New MemoryStream(File.ReadAllBytes(FilePath))
 
             AddPrintLayoutFileToDataBase = AddPrintLayoutToDataBase(Str, RefID, LayoutName, DefaultLayout, PreLayout, OldID)
 
@@ -472,8 +464,6 @@ Public Class PackageUpdatesform
 
                 If Not Path.EndsWith("\") Then Path = Path & "\"
 
-                Dim Files As New ArrayList
-
                 Dim Ext, F, CurrentFile As String
 
                 ' The ".f" files that FilterQty counts; the extension is lowercased before ".f" is
@@ -515,10 +505,10 @@ Public Class PackageUpdatesform
                             ' Existing filters are matched on the title inside the file, not the
                             ' file name. Without a title line this function returns Nothing, which
                             ' VB compares as an empty string.
-                            Dim F2 As String = GetFilterFileTitle(CurrentFile)
+                            Dim FileTitle As String = GetFilterFileTitle(CurrentFile)
                             Dim E As Boolean = False
                             For Each DR As DataRow In DT.Rows
-                                If DR.Item("DisplayText") = F2 Then
+                                If DR.Item("DisplayText") = FileTitle Then
                                     E = True
                                     Exit For
                                 End If
@@ -548,11 +538,10 @@ Public Class PackageUpdatesform
 
         End Sub
         Shared Sub ImportFilterToFile(ByVal LayId As Integer, ByVal FileName As String, ByVal FilterName As String, Optional ByVal OverwriteFilterTitle As Boolean = False)
-            Dim Fields() As String = {}, Filters() As String = {}, DDS() As String = {}
-            Dim FilterText As String = ""
+            Dim Fields() As String = {}, Filters() As String = {}
 
-            Dim k As String = My.Computer.FileSystem.ReadAllText(FileName)
-            Dim Str() As String = k.Split(New String() {vbCrLf}, System.StringSplitOptions.None)
+            Dim FileText As String = My.Computer.FileSystem.ReadAllText(FileName)
+            Dim Str() As String = FileText.Split(New String() {vbCrLf}, System.StringSplitOptions.None)
 
             Dim S As String
             Dim L As Integer
@@ -575,10 +564,8 @@ Public Class PackageUpdatesform
                 ReDim Preserve Filters(0 To Filters.Length)
 
                 Fields(Fields.Length - 1) = S
-                ' The expression two lines below the field is what gets stored. FilterText keeps
-                ' the middle line, but nothing passes it on.
+                ' The expression two lines below the field is what gets stored.
                 Filters(Filters.Length - 1) = Str(L + 2)
-                FilterText = Str(L + 1)
             Next
 
             CreateFilter(LayId, FilterName, Fields, Filters)
@@ -623,11 +610,10 @@ Public Class PackageUpdatesform
         Private Shared Function GetFilterFileTitle(ByVal FileName As String) As String
 
 
-            Dim Fields() As String = {}, Filters() As String = {}, DDS() As String = {}
-            Dim FilterText As String = ""
+            Dim Fields() As String = {}, Filters() As String = {}
 
-            Dim k As String = My.Computer.FileSystem.ReadAllText(FileName)
-            Dim Str() As String = k.Split(New String() {vbCrLf}, System.StringSplitOptions.None)
+            Dim FileText As String = My.Computer.FileSystem.ReadAllText(FileName)
+            Dim Str() As String = FileText.Split(New String() {vbCrLf}, System.StringSplitOptions.None)
 
             Dim S As String
             Dim L As Integer
