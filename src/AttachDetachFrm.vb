@@ -91,7 +91,6 @@ Friend Class AttachDetachFrm
     ''' </summary>
     Private Sub AttachServerNameBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AttachServerNameBox.TextChanged, DetachServerBox.TextChanged
         DetachDBNameBox.Tag = Nothing
-        DetachDBNameBox.Tag = Nothing
     End Sub
 
     Private Sub DataPathTxt_EditValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataPathTxt.EditValueChanged
