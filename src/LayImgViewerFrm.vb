@@ -19,11 +19,10 @@ Public Class LayImgViewerFrm
     ''' </summary>
     Public Sub CustomShow(ByVal Path As String, ByVal FileInitial As String)
         Try
-            Dim StrArray As String()
-            StrArray = IO.Directory.GetFiles(Path, FileInitial & "*" & ".bmp", SearchOption.TopDirectoryOnly)
-            If StrArray.Length = 0 Then Exit Sub
+            Dim Pictures As String() = IO.Directory.GetFiles(Path, FileInitial & "*.bmp", SearchOption.TopDirectoryOnly)
+            If Pictures.Length = 0 Then Exit Sub
             Dim frm As New LayImgViewerFrm
-            frm.PicList = StrArray
+            frm.PicList = Pictures
             frm.ShowNextImg()
             frm.PrevBtn.Enabled = False
             frm.ShowDialog()
