@@ -28,7 +28,7 @@ Friend Class MainForm
     End Sub
 
     Private Sub RestoreIMG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RestoreIMG.Click
-        RestoreOptionFrm.Customshow(CurrentCNN)
+        RestoreOptionFrm.CustomShow(CurrentCNN)
     End Sub
 
     Public Sub New()

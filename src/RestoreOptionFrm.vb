@@ -5,7 +5,7 @@ Friend Class RestoreOptionFrm
     ''' Shows the dialog modally and returns its result, or None if showing it throws. With a
     ''' Nothing connection the boxes stay empty and ConnectionTimeOut stays 0.
     ''' </summary>
-    Public Shared Function Customshow(ByVal DefaultCnn As MySqlServer.MyConnection) As DialogResult
+    Public Shared Function CustomShow(ByVal DefaultCnn As MySqlServer.MyConnection) As DialogResult
         Dim res As DialogResult = Nothing
         With New RestoreOptionFrm
             Try
