@@ -7,19 +7,19 @@ Friend Class AttachDetachFrm
     ''' dialog's result, or None if an exception is raised.
     ''' </summary>
     Shared Function CustomShow(ByVal CurCnn As MyConnection) As DialogResult
-        Dim AttachDetachFrm As New AttachDetachFrm
+        Dim F As New AttachDetachFrm
         Try
             If CurCnn IsNot Nothing Then
-                AttachDetachFrm.DetachDBNameBox.Text = CurCnn.DatabaseName
-                AttachDetachFrm.DetachServerBox.Text = CurCnn.ServerName
+                F.DetachDBNameBox.Text = CurCnn.DatabaseName
+                F.DetachServerBox.Text = CurCnn.ServerName
             End If
-            AttachDetachFrm.ShowDialog()
-            Return AttachDetachFrm.DialogResult
+            F.ShowDialog()
+            Return F.DialogResult
         Catch ex As Exception
             MyErrorMsgBox(ex, "", False)
             Return DialogResult.None
         Finally
-            AttachDetachFrm.Close()
+            F.Close()
         End Try
     End Function
     Private Sub AttachBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AttachBtn.Click
