@@ -38,7 +38,7 @@ Public Class NewDatabaseForm
 
     Private Sub OkBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkBtn.Click
 
-        Dim MouseCursor As New MouseCursor
+        Dim MouseCur As New MouseCursor
 
         Try
             'بررسی درستی و آماده بودن اطلاعات ورودی
@@ -69,7 +69,7 @@ Public Class NewDatabaseForm
         Catch ex As Exception
             MyErrorMsgBox(ex)
         Finally
-            MouseCursor.Release()
+            MouseCur.Release()
         End Try
     End Sub
 
