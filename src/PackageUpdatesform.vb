@@ -230,17 +230,11 @@ Public Class PackageUpdatesform
                         If Rep AndAlso Not Cat.Contains(Ext) Then
                             Cat.Add(Ext)
 
-                            Try
+                            Dim Cm As New CustomCommand("[DeleteLayouts]", Nothing, CommandType.StoredProcedure, Nothing, False, False, 0)
 
-                                Dim Cm As New CustomCommand("[DeleteLayouts]", Nothing, CommandType.StoredProcedure, Nothing, False, False, 0)
+                            Cm.Parameters("@FKID", CInt(Ext.TrimStart(".")))
 
-                                Cm.Parameters("@FKID", CInt(Ext.TrimStart(".")))
-
-                                Cm.Execute(False)
-
-                            Catch ex As Exception
-                                Throw
-                            End Try
+                            Cm.Execute(False)
 
                         End If
 
@@ -361,17 +355,11 @@ Public Class PackageUpdatesform
                         If Rep AndAlso Not Cat.Contains(Ext) Then
                             Cat.Add(Ext)
 
-                            Try
+                            Dim Cm As New CustomCommand("[DeletePrintLayouts]", Nothing, CommandType.StoredProcedure, Nothing, False, False, 0)
 
-                                Dim Cm As New CustomCommand("[DeletePrintLayouts]", Nothing, CommandType.StoredProcedure, Nothing, False, False, 0)
+                            Cm.Parameters("@FKID", CInt(Ext))
 
-                                Cm.Parameters("@FKID", CInt(Ext))
-
-                                Cm.Execute(False)
-
-                            Catch ex As Exception
-                                Throw
-                            End Try
+                            Cm.Execute(False)
 
                         End If
 
@@ -482,17 +470,11 @@ Public Class PackageUpdatesform
                         If Rep AndAlso Not Cat.Contains(Ext) Then
                             Cat.Add(Ext)
 
-                            Try
+                            Dim Cm As New CustomCommand("[StpDeleteFilters]", Nothing, CommandType.StoredProcedure, Nothing, False, False, 0)
 
-                                Dim Cm As New CustomCommand("[StpDeleteFilters]", Nothing, CommandType.StoredProcedure, Nothing, False, False, 0)
+                            Cm.Parameters("@layoutid", CInt(Ext))
 
-                                Cm.Parameters("@layoutid", CInt(Ext))
-
-                                Cm.Execute(False)
-
-                            Catch ex As Exception
-                                Throw
-                            End Try
+                            Cm.Execute(False)
 
                         End If
 
