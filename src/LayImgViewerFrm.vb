@@ -39,19 +39,22 @@ Public Class LayImgViewerFrm
         If CurrentImgIndex >= PicList.Length Then
             CurrentImgIndex = PicList.Length - 1
         End If
-        Dim OldImage As Image = IMG.Image
-        IMG.Image = Image.FromFile(IO.Path.GetFullPath(PicList(CurrentImgIndex)))
-        If OldImage IsNot Nothing Then OldImage.Dispose()
-        NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
-        PrevBtn.Enabled = CurrentImgIndex > 0
+        ShowCurrentImg()
     End Sub
     Private Sub ShowPrevImg() Handles PrevBtn.Click
         CurrentImgIndex -= 1
         If CurrentImgIndex < 0 Then CurrentImgIndex = 0
+        ShowCurrentImg()
+    End Sub
+    ''' <summary>
+    ''' Shows the picture at CurrentImgIndex, disposes the one it replaces, and enables each
+    ''' button while there is a picture on its side.
+    ''' </summary>
+    Private Sub ShowCurrentImg()
         Dim OldImage As Image = IMG.Image
         IMG.Image = Image.FromFile(IO.Path.GetFullPath(PicList(CurrentImgIndex)))
         If OldImage IsNot Nothing Then OldImage.Dispose()
-        PrevBtn.Enabled = CurrentImgIndex > 0
         NextBtn.Enabled = (CurrentImgIndex <> PicList.Length - 1)
+        PrevBtn.Enabled = CurrentImgIndex > 0
     End Sub
 End Class
